@@ -59,7 +59,7 @@ Public Class [Global]
 
     End Sub
 
-    Private Sub Global_AcquireRequestState(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.AcquireRequestState
+    Private Sub Global_AcquireRequestState(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.PostAcquireRequestState
 
         Dim PrimaryServerID As String = Request.QueryString("server_guid")
         ' Only a non-empty server_guid replaces the stored session value, because an absent query

@@ -1,4 +1,4 @@
-<%@ Page Language="VB" AutoEventWireup="false" CodeFile="simulator.aspx.vb" Inherits="simulator" ValidateRequestMode="Disabled" %>
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="simulator" %>
 
 <!DOCTYPE html>
 

@@ -40,7 +40,6 @@ Public Class software_aspx
         MyBase.FrameworkInitialize()
         Me.__BuildControlTree(Me)
         Me.AddWrappedFileDependencies(__fileDependencies)
-        Me.ValidateRequestMode = System.Web.UI.ValidateRequestMode.Disabled
     End Sub
 
     <System.Diagnostics.DebuggerNonUserCode()>
@@ -185,10 +184,10 @@ Public Class software
                 End Try
 
                 If Not incoming_xml Is Nothing Then
-                    If incoming_xml.Tables.Contains("request_param") AndAlso incoming_xml.Tables("request_param").Columns.Contains("name") And incoming_xml.Tables("request_param").Columns.Contains("value") Then _
+                    If incoming_xml.Tables.Contains("request_param") AndAlso incoming_xml.Tables("request_param").Columns.Contains("name") AndAlso incoming_xml.Tables("request_param").Columns.Contains("value") Then _
                         request_param = incoming_xml.Tables("request_param")
 
-                    If incoming_xml.Tables.Contains("ninja_param") AndAlso incoming_xml.Tables("ninja_param").Columns.Contains("name") And incoming_xml.Tables("ninja_param").Columns.Contains("value") Then _
+                    If incoming_xml.Tables.Contains("ninja_param") AndAlso incoming_xml.Tables("ninja_param").Columns.Contains("name") AndAlso incoming_xml.Tables("ninja_param").Columns.Contains("value") Then _
                         ninja_params = incoming_xml.Tables("ninja_param")
                 End If
 

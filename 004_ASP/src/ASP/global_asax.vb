@@ -1,0 +1,5 @@
+Namespace ASP
+    Public Class global_asax
+        Inherits Global.Global
+    End Class
+End Namespace
