@@ -59,7 +59,7 @@ CONF
   nginx -c "$run/nginx.conf"
   # The first request compiles Global.asax.
   for _ in $(seq 1 60); do
-    curl -s -o /dev/null http://127.0.0.1/datasource.ashx && break
+    curl -sf -o /dev/null http://127.0.0.1/datasource.ashx && break
     sleep 1
   done
   echo "The site runs at http://127.0.0.1/"
@@ -78,7 +78,9 @@ test() {
   start
   trap stop EXIT
   dotnet build tests/Tests.vbproj -nologo -v q
-  mono "$HOME/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" tests/bin/Tests.dll
+  local packages
+  packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')
+  mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" tests/bin/Tests.dll
 }
 
 "$@"
