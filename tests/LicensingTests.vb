@@ -80,12 +80,15 @@ Public Class LicensingTests
 
         Dim fields As New Dictionary(Of String, String) From {{"btn_do", "x"}, {"tbox_UserName", "bob"}, {"tbox_Realm", "sip.example"}}
         page = Postback("sandbox/tests/partner_mia_provioning.aspx" & query, fields).Text
-        Dim xml As String = WebUtility.HtmlDecode(Regex.Match(page, "name=""hid_xml"" value=""([^""]*)""").Groups(1).Value)
-        Dim root As XElement = XDocument.Parse(xml).Root
+        Dim hidden As String = Regex.Match(page, "name=""hid_xml"" value=""([^""]*)""").Groups(1).Value
+        Dim root As XElement = XDocument.Parse(WebUtility.UrlDecode(hidden)).Root
         Assert.Equal("bob", root.Element("SipAccount").Element("UserName").Value)
         Assert.Equal("sip.example", root.Element("SipAccount").Element("Realm").Value)
         Assert.Equal(_key, root.Element("License").Element("LicenseKey").Value)
         Assert.Matches("<div><div>sent</div><div>[^<]*bob", page)
+        ' Pressed again, the page posts its answer back with the form.
+        fields("hid_xml") = hidden
+        Assert.Contains("<div><div>received</div>", Postback("sandbox/tests/partner_mia_provioning.aspx" & query, fields).Text)
 
         page = Postback("sandbox/tests/partner_mia_provioning.aspx" & query.Replace("brandid=3", "brandid=abc"), fields).Text
         Assert.Matches("<div><div>Exception</div><div>[^<]*500", page)

@@ -51,10 +51,13 @@ Public Class sandbox_tests_partner_mia_provioning
                 newStream.Write(body, 0, body.Length)
             End Using
 
+            Dim xml As String
             Using webResponse As System.Net.WebResponse = webRequest.GetResponse(), reader As New StreamReader(webResponse.GetResponseStream())
-                hid_xml.Value = reader.ReadToEnd()
+                xml = reader.ReadToEnd()
             End Using
-            AddLog("received", hid_xml.Value)
+            AddLog("received", xml)
+            ' URL-encoded as the handler's body is, so that the next postback passes request validation.
+            hid_xml.Value = HttpUtility.UrlEncode(xml, Text.Encoding.UTF8)
         Catch ex As Exception
             div_exception.InnerHtml = String.Format("<div></div><div><div><div>Exception</div><div>{0}</div></div></div>", Server.HtmlEncode(ex.Message))
         End Try
