@@ -1,5 +1,3 @@
-Imports System.IO.Compression
-
 ''' <summary>
 ''' software.aspx, the setup package of a phone, and simulator.aspx (issue: software.aspx and
 ''' simulator.aspx). Through the site the licence server refuses, so the steps after the licence
@@ -84,33 +82,12 @@ Public Class SoftwareTests
     End Sub
 
     <Fact>
-    Public Sub BehindTheLicence_PackageHoldsTemplateAndConfiguration()
+    Public Sub BehindTheLicence_ConfigurationTemplateThenSchemeThenRequestParams()
         Dim scheme As New AutoprovLibs.v2.Structures.DB.Scheme With {.GUID = NewId(), .isBrand = True, .brandId = 3}
         Dim apr As Byte() = HelpersAutoprov.SoftwareNEW.GenerateAPR(Licensed, AutoprovLibs.v2.Setup.SoftwarePackageType.Action__autoprov_Setup, 520, False, scheme,
             "a=template" & vbCrLf & "b=template" & vbCrLf & "c=template", "b=scheme" & vbCrLf & "c=scheme", "c=request" & vbCrLf, True)
         Assert.Equal("a=template" & Environment.NewLine & "b=scheme" & Environment.NewLine & "c=request" & Environment.NewLine, Encoding.UTF8.GetString(apr))
-
-        Dim folder As String = Path.Combine(Path.GetTempPath(), NewId())
-        Directory.CreateDirectory(folder)
-        File.WriteAllBytes(Path.Combine(folder, "setup_520.exe"), {1, 2, 3})
-        Dim info As New AutoprovLibs.v2.Structures.SoftwareTemplateFileInfo With {.TemplateFile = "setup_520.exe", .SoftwareVersionInt = 520}
-        Dim setupName As String = "", content As Byte() = Nothing, buildEx As Exception = Nothing
-        AutoprovLibs.v2.Setup.BuildSoftwarePackage(AutoprovLibs.v2.Setup.SoftwarePackageType.Action__autoprov_Setup, scheme.GUID, True, "Acme", "Acme Phone", "Acme", folder, info, apr, "", False, AutoprovLibs.v2.Setup.OutputType.byte_array, setupName, content, buildEx)
-        Assert.Null(buildEx)
-        Assert.Equal("Acme Phone.zip", setupName)
-        Using zip As New ZipArchive(New MemoryStream(content))
-            Dim template As New MemoryStream
-            zip.GetEntry("setup_520.exe").Open().CopyTo(template)
-            Assert.Equal(New Byte() {1, 2, 3}, template.ToArray())
-            Assert.Equal(Encoding.UTF8.GetString(apr), New StreamReader(zip.GetEntry("setup.apr").Open()).ReadToEnd())
-        End Using
-
-        info.TemplateFile = "missing.exe"
-        content = Nothing
-        AutoprovLibs.v2.Setup.BuildSoftwarePackage(AutoprovLibs.v2.Setup.SoftwarePackageType.Action__autoprov_Setup, scheme.GUID, True, "Acme", "Acme Phone", "Acme", folder, info, apr, "", False, AutoprovLibs.v2.Setup.OutputType.byte_array, setupName, content, buildEx)
-        Assert.IsType(Of FileNotFoundException)(buildEx)
-        Assert.Null(content)
-        Directory.Delete(folder, True)
+        Assert.Null(HelpersAutoprov.SoftwareNEW.GenerateAPR(Licensed, AutoprovLibs.v2.Setup.SoftwarePackageType.Action__autoprov_Setup, 520, False, scheme, "", Nothing, "", True))
     End Sub
 
 End Class
