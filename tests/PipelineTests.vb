@@ -79,6 +79,8 @@ Public Class PipelineTests
         Dim body As String = String.Format("<r><request_param name=""phone_id"" value=""{0}""/><ninja_param name=""a"" value=""1""/></r>", phone)
         Dim answer As XDocument = XDocument.Parse(Send("software.aspx?server_guid=second", Encoding.UTF8.GetBytes(body)).Text)
         Assert.Equal("505", answer.Root.Element("Error").Element("ErrorCode").Value)
+        Assert.Equal(200, Send("sendAccounts.aspx?server_guid=second").Status)
+        Assert.Equal(200, Send("sandbox/tests/partner_mia_provioning.aspx?server_guid=second&schemeguid=s&phoneid=p&brandid=1&licensekey=k").Status)
     End Sub
 
     <Fact>

@@ -5,8 +5,8 @@
 ''' </summary>
 Public Class SoftwareTests
 
-    Private Shared Function ErrorCode(body As String) As String
-        Dim answer As Answer = Send("software.aspx", Encoding.UTF8.GetBytes(body))
+    Private Shared Function ErrorCode(body As String, Optional contentType As String = "application/xml") As String
+        Dim answer As Answer = Send("software.aspx", Encoding.UTF8.GetBytes(body), contentType)
         Assert.StartsWith("text/xml", answer.Headers("Content-Type"))
         Return XDocument.Parse(answer.Text).Root.Element("Error").Element("ErrorCode").Value
     End Function
@@ -21,6 +21,7 @@ Public Class SoftwareTests
         Assert.Equal("621", ErrorCode("<r><request_param name=""phone_id"" value=""x""/></r>"))
         Assert.Equal("701", ErrorCode("<r><request_param name=""user"" value=""x""/><ninja_param name=""a"" value=""1""/></r>"))
         Assert.Equal("711", ErrorCode(String.Format(request, NewId())))
+        Assert.Equal("711", ErrorCode(String.Format(request, NewId()), "application/x-www-form-urlencoded"))
         Assert.Equal("505", ErrorCode(String.Format(request, phone)))
     End Sub
 

@@ -5,6 +5,7 @@ Namespace ASP
     <System.Runtime.CompilerServices.CompilerGlobalScope()>
     Public Class sandbox_tests_partner_mia_provioning_aspx
         Inherits Global.sandbox_tests_partner_mia_provioning
+        Implements System.Web.SessionState.IRequiresSessionState
 
         Private Shared __initialized As Boolean
         Private Shared __fileDependencies As Object

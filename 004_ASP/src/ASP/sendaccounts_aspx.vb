@@ -5,6 +5,7 @@ Imports System.Web.UI.HtmlControls
 Namespace ASP
     Public Class sendaccounts_aspx
         Inherits Global.dev_xmlAccountsImporter_sendAccounts
+        Implements System.Web.SessionState.IRequiresSessionState
 
         Public Sub New()
             Me.AppRelativeVirtualPath = "~/sendAccounts.aspx"
