@@ -80,6 +80,7 @@ Public Class PipelineTests
         Dim answer As XDocument = XDocument.Parse(Send("software.aspx?server_guid=second", Encoding.UTF8.GetBytes(body)).Text)
         Assert.Equal("505", answer.Root.Element("Error").Element("ErrorCode").Value)
         Assert.Equal(200, Send("sendAccounts.aspx?server_guid=second").Status)
+        Assert.Equal(200, Send("services.aspx?server_guid=second", Encoding.UTF8.GetBytes("<a/>")).Status)
         Assert.Equal(200, Send("sandbox/tests/partner_mia_provioning.aspx?server_guid=second&schemeguid=s&phoneid=p&brandid=1&licensekey=k").Status)
     End Sub
 

@@ -63,8 +63,8 @@ Public Class [Global]
 
         Dim PrimaryServerID As String = Request.QueryString("server_guid")
         ' Only a non-empty server_guid replaces the stored session value, because an absent query
-        ' value compares equal to "".
-        If (PrimaryServerID > "") Then
+        ' value compares equal to "", and only where the request has session state.
+        If (PrimaryServerID > "") AndAlso Context.Session IsNot Nothing Then
             Session("Session_PrimaryServerGUID") = PrimaryServerID
         End If
 
