@@ -17,6 +17,7 @@ Public Class datasource
         Dim RR() As Byte
         Dim m_ErrorMsg As String = ""
         RR = FileToByteArray(m_ErrorMsg, Ef)
+        If m_ErrorMsg > "" Then Throw New HttpException(500, m_ErrorMsg)
 
         ResponseBYTE(RR, "data.xml", ResponseType.FileAttachment, System.Text.Encoding.UTF8)
 
