@@ -8,12 +8,12 @@ Public Class dev_xmlAccountsImporter_sendAccounts
     Inherits System.Web.UI.Page
 
     Private Sub dev_xmlAccountsImporter_sendAccounts_Init(sender As Object, e As EventArgs) Handles Me.Init
-        If Request.QueryString("do") = "get_serv_vars" Then
+        If Request.QueryString("do") = "get_serv_vars" AndAlso Request.IsLocal Then
 
             Response.Write(HelpersObnorelPublic.HTTP.GetServerVariables(HelpersObnorelPublic.HTTP.ServerVariablesOutputFormat.Html))
         End If
 
-        If Request.QueryString("do") = "get_path" Then
+        If Request.QueryString("do") = "get_path" AndAlso Request.IsLocal Then
 
             Dim sbServiceURI As New System.Text.StringBuilder
             With Request.ServerVariables
@@ -116,6 +116,9 @@ Public Class dev_xmlAccountsImporter_sendAccounts
             Dim reader As BinaryReader = New BinaryReader(newStreamResponse)
             Dim fileLenght As Integer = Convert.ToInt32(webResponse.ContentLength)
             Dim data As Byte() = reader.ReadBytes(fileLenght)
+            reader.Close()
+            newStreamResponse.Close()
+            webResponse.Close()
 
             Dim sOutput As String = HelpersObnorelPublic.InOut.ByteArrayToString(data)
 

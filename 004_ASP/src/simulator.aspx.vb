@@ -8,7 +8,7 @@ Public Class simulator
     Inherits System.Web.UI.Page
 
     Private Sub simulator_Init(sender As Object, e As EventArgs) Handles Me.Init
-        If Request.QueryString("do") = "get_serv_vars" Then
+        If Request.QueryString("do") = "get_serv_vars" AndAlso Request.IsLocal Then
 
             Response.Write(HelpersObnorelPublic.HTTP.GetServerVariables(HelpersObnorelPublic.HTTP.ServerVariablesOutputFormat.Html))
         End If
@@ -81,50 +81,52 @@ Public Class simulator
             Try
                 webResponse = webRequest.GetResponse()
             Catch ex As System.Net.WebException
-
+                Response.Write(ex.Message)
             End Try
 
             If webResponse Is Nothing Then Exit Sub
             Dim newStreamResponse As Stream = webResponse.GetResponseStream()
             Dim reader As BinaryReader = New BinaryReader(newStreamResponse)
-            Dim fileLenght As Integer = Convert.ToInt32(webResponse.ContentLength)
-            Dim content As Byte() = reader.ReadBytes(fileLenght)
+            Try
+                Dim fileLenght As Integer = Convert.ToInt32(webResponse.ContentLength)
+                Dim content As Byte() = reader.ReadBytes(fileLenght)
 
-            Dim filename As String = "NinjaEnt.exe"
-            Dim headers As System.Net.WebHeaderCollection = webResponse.Headers
-            If headers IsNot Nothing Then
-                Dim contentDisposition As String = headers.Get("content-disposition")
-                If contentDisposition IsNot Nothing AndAlso contentDisposition.Length > 0 Then
-                    Dim splitContentDisposition As String() = contentDisposition.Split(New [String]() {"filename="}, StringSplitOptions.None)
-                    If splitContentDisposition.Length > 1 Then
-                        filename = splitContentDisposition(1)
+                Dim filename As String = "NinjaEnt.exe"
+                Dim headers As System.Net.WebHeaderCollection = webResponse.Headers
+                If headers IsNot Nothing Then
+                    Dim contentDisposition As String = headers.Get("content-disposition")
+                    If contentDisposition IsNot Nothing AndAlso contentDisposition.Length > 0 Then
+                        Dim splitContentDisposition As String() = contentDisposition.Split(New [String]() {"filename="}, StringSplitOptions.None)
+                        If splitContentDisposition.Length > 1 Then
+                            filename = splitContentDisposition(1)
+                        End If
                     End If
                 End If
-            End If
 
-            If content.Length > 0 Then
+                If content.Length > 0 Then
 
-                With Response
-                    .Clear()
-                    .ClearHeaders()
-                    .Charset = "utf-8"
-                    .Expires = 0
-                    .ContentType = webResponse.ContentType
-                    .BinaryWrite(content)
+                    With Response
+                        .Clear()
+                        .ClearHeaders()
+                        .Charset = "utf-8"
+                        .Expires = 0
+                        .ContentType = webResponse.ContentType
+                        .BinaryWrite(content)
 
-                    .AddHeader("content-length", Convert.ToString(webResponse.ContentLength))
-                    .AddHeader("content-disposition", "attachment;filename=" + filename)
-                    .AddHeader("content-description", "File Transfer")
-                    .AddHeader("content-transfer-encoding", "binary")
-                    .AddHeader("expires", "0")
-                    .Flush()
-                    .Close()
-                End With
-            End If
-
-            reader.Close()
-            newStreamResponse.Close()
-            webResponse.Close()
+                        .AddHeader("content-length", Convert.ToString(webResponse.ContentLength))
+                        .AddHeader("content-disposition", "attachment;filename=" + filename)
+                        .AddHeader("content-description", "File Transfer")
+                        .AddHeader("content-transfer-encoding", "binary")
+                        .AddHeader("expires", "0")
+                        .Flush()
+                        .Close()
+                    End With
+                End If
+            Finally
+                reader.Close()
+                newStreamResponse.Close()
+                webResponse.Close()
+            End Try
 
         End With
 

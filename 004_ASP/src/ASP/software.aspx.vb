@@ -442,7 +442,7 @@ Public Class software
 
 
         Catch ex As Exception
-
+            ResponseErrorXML(ResponseErrorType.Exception, False, "", ex.Message)
         Finally
 
         End Try
@@ -496,7 +496,7 @@ Public Class software
     Private Sub AppendNode(ByVal parentNode As Xml.XmlElement, ByVal nodeName As String, ByVal innerXml As String)
         Dim elmNode As Xml.XmlElement = parentNode.OwnerDocument.CreateElement(nodeName)
         parentNode.AppendChild(elmNode)
-        elmNode.InnerXml = innerXml
+        elmNode.InnerText = innerXml
         elmNode.IsEmpty = False
     End Sub
 #End Region
