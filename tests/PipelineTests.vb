@@ -86,7 +86,7 @@ Public Class PipelineTests
 
     <Fact>
     Public Sub PagesAndHandlers_CarryNoCacheHeaders()
-        For Each answer As Answer In {Send("004_ASP/src/simulator.aspx"), Send("services.aspx", Encoding.UTF8.GetBytes("<a/>"))}
+        For Each answer As Answer In {Send("simulator.aspx"), Send("services.aspx", Encoding.UTF8.GetBytes("<a/>"))}
             Assert.Contains("no-cache", answer.Headers("Cache-Control"))
             Assert.Contains("no-store", answer.Headers("Cache-Control"))
             Assert.NotNull(answer.Headers("Expires"))

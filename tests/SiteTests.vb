@@ -17,7 +17,7 @@ Public Class SiteTests
 
     <Fact>
     Public Sub GetServVars_WritesTheServerVariables()
-        For Each page As String In {"004_ASP/src/simulator.aspx", "sendAccounts.aspx"}
+        For Each page As String In {"simulator.aspx", "sendAccounts.aspx"}
             Dim text As String = Send(page & "?do=get_serv_vars").Text
             Assert.Contains("<tr><td>LOCAL_ADDR</td><td>127.0.0.1</td></tr>", text)
             Assert.Contains("<tr><td>PATH_INFO</td><td>/" & page & "</td></tr>", text)

@@ -28,7 +28,7 @@ Public Class SoftwareTests
     <Fact>
     Public Sub Simulator_AnswersTheUploadAsADownloadOfSoftwaresAnswer()
         Dim upload As Byte() = Encoding.UTF8.GetBytes(String.Format("<r><request_param name=""phone_id"" value=""{0}""/><ninja_param name=""a"" value=""1""/></r>", NewId()))
-        Dim answer As Answer = Postback("004_ASP/src/simulator.aspx", New Dictionary(Of String, String) From {{"btn_request", "Request Phone"}}, "upl_configXml", upload)
+        Dim answer As Answer = Postback("simulator.aspx", New Dictionary(Of String, String) From {{"btn_request", "Request Phone"}}, "upl_configXml", upload)
         Assert.StartsWith("attachment;filename=", answer.Headers("content-disposition"))
         Assert.Equal("711", XDocument.Parse(answer.Text).Root.Element("Error").Element("ErrorCode").Value)
     End Sub
