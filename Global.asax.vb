@@ -31,10 +31,10 @@ Public Class [Global]
 
     Private Sub Global_BeginRequest(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.BeginRequest
 
-        Dim path As String = IO.Path.GetExtension(HttpContext.Current.Request.Path)
+        Dim ext As String = IO.Path.GetExtension(HttpContext.Current.Request.Path)
         ' The match is case-insensitive, unlike the check in PostRequestHandlerExecute. All other
         ' requests skip this setup.
-        If Not path.EndsWith(".aspx", StringComparison.InvariantCultureIgnoreCase) Then
+        If Not ext.EndsWith(".aspx", StringComparison.InvariantCultureIgnoreCase) Then
             Exit Sub
         End If
 
@@ -59,7 +59,7 @@ Public Class [Global]
 
     End Sub
 
-    Private Sub Global_AcquireRequestState(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.PostAcquireRequestState
+    Private Sub Global_PostAcquireRequestState(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.PostAcquireRequestState
 
         Dim PrimaryServerID As String = Request.QueryString("server_guid")
         ' Only a non-empty server_guid replaces the stored session value, because an absent query

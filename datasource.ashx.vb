@@ -13,13 +13,13 @@ Public Class datasource
 
     Sub ProcessRequest(ByVal context As HttpContext) Implements IHttpHandler.ProcessRequest
 
-        Dim Ef As String = System.IO.Path.Combine(context.Request.PhysicalApplicationPath, "App_Data\temp_params2.xml")
-        Dim RR() As Byte
-        Dim m_ErrorMsg As String = ""
-        RR = FileToByteArray(m_ErrorMsg, Ef)
-        If m_ErrorMsg > "" Then Throw New HttpException(500, m_ErrorMsg)
+        Dim filePath As String = System.IO.Path.Combine(context.Request.PhysicalApplicationPath, "App_Data\temp_params2.xml")
+        Dim fileBytes() As Byte
+        Dim errorMsg As String = ""
+        fileBytes = FileToByteArray(errorMsg, filePath)
+        If errorMsg > "" Then Throw New HttpException(500, errorMsg)
 
-        ResponseBYTE(RR, "data.xml", ResponseType.FileAttachment, System.Text.Encoding.UTF8)
+        ResponseBYTE(fileBytes, "data.xml", ResponseType.FileAttachment, System.Text.Encoding.UTF8)
 
 
     End Sub

@@ -114,8 +114,8 @@ Public Class dev_xmlAccountsImporter_sendAccounts
 
             Dim newStreamResponse As Stream = webResponse.GetResponseStream()
             Dim reader As BinaryReader = New BinaryReader(newStreamResponse)
-            Dim fileLenght As Integer = Convert.ToInt32(webResponse.ContentLength)
-            Dim data As Byte() = reader.ReadBytes(fileLenght)
+            Dim fileLength As Integer = Convert.ToInt32(webResponse.ContentLength)
+            Dim data As Byte() = reader.ReadBytes(fileLength)
             reader.Close()
             newStreamResponse.Close()
             webResponse.Close()

@@ -27,8 +27,8 @@ Public Class simulator
                 Dim fileLength As Integer = uploadFileCollection(uploadedFile).ContentLength
 
                 Dim uploadStream As Stream = uploadFileCollection(uploadedFile).InputStream
-                Dim imgByte As Byte() = HelpersObnorelPublic.InOut.StreamToByteArray(uploadStream, fileLength)
-                RequestSoftphone(imgByte)
+                Dim xmlBytes As Byte() = HelpersObnorelPublic.InOut.StreamToByteArray(uploadStream, fileLength)
+                RequestSoftphone(xmlBytes)
             End If
         Next
     End Sub
@@ -88,8 +88,8 @@ Public Class simulator
             Dim newStreamResponse As Stream = webResponse.GetResponseStream()
             Dim reader As BinaryReader = New BinaryReader(newStreamResponse)
             Try
-                Dim fileLenght As Integer = Convert.ToInt32(webResponse.ContentLength)
-                Dim content As Byte() = reader.ReadBytes(fileLenght)
+                Dim fileLength As Integer = Convert.ToInt32(webResponse.ContentLength)
+                Dim content As Byte() = reader.ReadBytes(fileLength)
 
                 Dim filename As String = "NinjaEnt.exe"
                 Dim headers As System.Net.WebHeaderCollection = webResponse.Headers

@@ -276,7 +276,7 @@ Public Class software
                 Dim serviceAuthUsername As String = ""
 
 
-                Dim twPair As New StringBuilder
+                Dim whitelistedParams As New StringBuilder
                 For Each nParam As DataRow In white_list_param.Rows
                     If nParam("name") > "" AndAlso nParam("name").ToString.ToLower = "\ProjectSpecial\ACSAuth\Enabled".ToLower Then _
                         isServiceAuthEnabled = (nParam("value") = 1)
@@ -288,7 +288,7 @@ Public Class software
                     If nParam("name") > "" AndAlso nParam("name").ToString.ToLower = "\ProjectSpecial\ACSAuth\Password".ToLower Then _
                         serviceAuthPswd = nParam("value")
 
-                    twPair.AppendFormat("{0}={1}{2}", nParam("name"), nParam("value"), Environment.NewLine)
+                    whitelistedParams.AppendFormat("{0}={1}{2}", nParam("name"), nParam("value"), Environment.NewLine)
                 Next
 
                 isServiceAuthEnabled = isServiceAuthEnabled And isACSModuleEnabled
@@ -311,19 +311,19 @@ Public Class software
                 '' ****************************************************************************
 
                 Dim ninjaCfg As String = ""
-                Dim ninjaUserCfgk As String = ""
+                Dim ninjaUserCfg As String = ""
                 Dim ninjaHistoryCfg As Integer = Nothing
                 Dim ninjaMaxsetupsCfg As Integer = Nothing
                 Dim ninjaKeepfilesCfg As Integer = Nothing
-                Dim ninjadHOTingCfg As Integer = Nothing
+                Dim ninjaHOTingCfg As Integer = Nothing
                 Dim ninjaHOTingQueueCfg As Integer = Nothing
                 If Not HelpersAutoprov.Config.GetAppConfiguration(ninjaCfg, _
-                                                                  ninjaUserCfgk, _
+                                                                  ninjaUserCfg, _
                                                                   ninjaHistoryCfg, _
                                                                   ninjaMaxsetupsCfg, _
                                                                   ninjaKeepfilesCfg, _
                                                                   False, _
-                                                                  ninjadHOTingCfg, ninjaHOTingQueueCfg) Then
+                                                                  ninjaHOTingCfg, ninjaHOTingQueueCfg) Then
                     ResponseErrorXML(ResponseErrorType.Can_not_read_the_configuration_data, acsLogEnabled, acsLogFolder)
                     Exit Sub
                 End If
@@ -384,7 +384,7 @@ Public Class software
                                                                    target_scheme,
                                                                    oTemplate_params,
                                                                    oScheme_params,
-                                                                   twPair.ToString(), True)
+                                                                   whitelistedParams.ToString(), True)
 
                 If setup_APR_content Is Nothing OrElse setup_APR_content.Length = 0 Then
                     ResponseErrorXML(ResponseErrorType.APR_buffer_is_empty, acsLogEnabled, acsLogFolder)
@@ -493,10 +493,10 @@ Public Class software
 
     End Sub
 
-    Private Sub AppendNode(ByVal parentNode As Xml.XmlElement, ByVal nodeName As String, ByVal innerXml As String)
+    Private Sub AppendNode(ByVal parentNode As Xml.XmlElement, ByVal nodeName As String, ByVal innerText As String)
         Dim elmNode As Xml.XmlElement = parentNode.OwnerDocument.CreateElement(nodeName)
         parentNode.AppendChild(elmNode)
-        elmNode.InnerText = innerXml
+        elmNode.InnerText = innerText
         elmNode.IsEmpty = False
     End Sub
 #End Region

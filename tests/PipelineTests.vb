@@ -12,8 +12,8 @@ Public Class PipelineTests
 
     ''' <summary>
     ''' In an application domain of its own, with an HttpContext for a request with ?server_guid=,
-    ''' sets the globals as Global does, then runs Global's AcquireRequestState, under a Multiple
-    ''' licence where multiple is True. Answers what it saw.
+    ''' sets the globals as Global does, then runs Global's PostAcquireRequestState handler, under a
+    ''' Multiple licence where multiple is True. Answers what it saw.
     ''' </summary>
     Private Shared Function RunAcquireRequestState(serverGuid As String, multiple As Boolean) As Dictionary(Of String, Object)
         Dim domain As AppDomain = AppDomain.CreateDomain("site", Nothing, AppDomain.CurrentDomain.SetupInformation)
@@ -51,7 +51,7 @@ Public Class PipelineTests
         ' Mono's HttpApplication hands out its Request only once the application has started.
         Dim factory As Type = GetType(HttpApplication).Assembly.GetType("System.Web.HttpApplicationFactory")
         factory.GetField("app_start_needed", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(factory.GetField("theFactory", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), False)
-        GetType([Global]).GetMethod("Global_AcquireRequestState", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(app, {app, EventArgs.Empty})
+        GetType([Global]).GetMethod("Global_PostAcquireRequestState", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(app, {app, EventArgs.Empty})
         domain.SetData("guid", context.Session("Session_PrimaryServerGUID"))
         domain.SetData("index", context.Session("SessDbConnectionIndex"))
     End Sub
