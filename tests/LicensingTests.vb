@@ -3,7 +3,7 @@ Imports System.Text.RegularExpressions
 
 ''' <summary>
 ''' The phone licence look-up of handler_mia_autoprov.ashx and svc.aspx, and the partner's page that
-''' posts to the handler (issues: the handler and svc.aspx; partner_mia_provioning.aspx).
+''' posts to the handler.
 ''' </summary>
 Public Class LicensingTests
     Private ReadOnly _scheme As String = NewId()

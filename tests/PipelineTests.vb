@@ -6,7 +6,7 @@ Imports System.Web.SessionState
 
 ''' <summary>
 ''' Global's pipeline: the application globals, the server licence, the database connection of a
-''' request, the no-cache headers and encrypt.aspx (issue: the application pipeline).
+''' request, the no-cache headers and encrypt.aspx.
 ''' </summary>
 Public Class PipelineTests
 

@@ -1,5 +1,5 @@
 ''' <summary>
-''' sendAccounts.aspx and the accounts-import service it posts to (issue: sendAccounts.aspx).
+''' sendAccounts.aspx and the accounts-import service it posts to.
 ''' </summary>
 Public Class SendAccountsTests
 

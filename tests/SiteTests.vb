@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The helper handler, the server-variables pages and the database queries that the jobs read
-''' through (issue: build, start and test the site).
+''' through.
 ''' </summary>
 Public Class SiteTests
 

@@ -1,7 +1,7 @@
 ''' <summary>
-''' software.aspx, the setup package of a phone, and simulator.aspx (issue: software.aspx and
-''' simulator.aspx). Through the site the licence server refuses, so the steps after the licence
-''' check are tested behind it, with a licence that the tests build themselves.
+''' software.aspx, the setup package of a phone, and simulator.aspx. Through the site the licence
+''' server refuses, so the steps after the licence check are tested behind it, with a licence that
+''' the tests build themselves.
 ''' </summary>
 Public Class SoftwareTests
 
