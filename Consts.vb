@@ -31,8 +31,7 @@ Public Class Queries2
             ' becomes an empty string. The id matches either the GUID or the phoneId column.
             Dim filter As String = String.Format("active=1 AND Deleted=0 AND (GUID='{0}' OR phoneId='{0}')", If(phoneId, "").Replace("'", "''"))
 
-            Dim ret As DataRow = HelpersObnorelPublic.SQL2.SELECT_ROW_FROM_TABLE(dbTable, filter, True)
-            Return ret
+            Return HelpersObnorelPublic.SQL2.SELECT_ROW_FROM_TABLE(dbTable, filter, True)
         End Function
 
         Public Shared Function getParams(schemeGUID As String, lcid As String, paramsType As AutoprovConsts.ParamsTypes, messageType As AutoprovConsts.MessageTypes) As DataRow
@@ -68,9 +67,7 @@ Public Class Queries2
             Dim dbTable As String = HelpersAutoprov.DB.GetTableName(AutoprovConsts.dbTables.XWCG_Settings)
             ' The enum is written as its integer value, for example "SettingType='3'".
             Dim filter As String = String.Format("SettingType='{0}'", CInt(settingType))
-            Dim ret As String = HelpersObnorelPublic.SQL2.SELECT_SCALAR_FROM_TABLE(dbTable, "settingValue", filter, GetType(String))
-
-            Return ret
+            Return HelpersObnorelPublic.SQL2.SELECT_SCALAR_FROM_TABLE(dbTable, "settingValue", filter, GetType(String))
         End Function
     End Class
 
@@ -86,9 +83,7 @@ Public Class Queries2
             Dim filter As String = String.Format("SchemeGUID='{0}'", If(schemeGUID, "").Replace("'", "''"))
 
             ' Rows come back ordered by FileName, ascending.
-            Dim ret As DataTable = HelpersObnorelPublic.SQL2.SELECT_FROM_TABLE(dbTable, fields, "FileName", HelpersObnorelPublic.SQL2.OrderBY.ASCENDING, filter, 0)
-
-            Return ret
+            Return HelpersObnorelPublic.SQL2.SELECT_FROM_TABLE(dbTable, fields, "FileName", HelpersObnorelPublic.SQL2.OrderBY.ASCENDING, filter, 0)
         End Function
     End Class
 
@@ -101,13 +96,11 @@ Public Class Queries2
         Private Shared _dbTableParams As String = HelpersAutoprov.DB.GetTableName(AutoprovConsts.dbTables.XWCG_Params)
 
         Public Shared Function GetAllSchemes() As DataTable
-            Dim ds As DataTable = HelpersObnorelPublic.SQL2.SELECT_FROM_TABLE(_dbTable, "Deleted=0", "")
-            Return ds
+            Return HelpersObnorelPublic.SQL2.SELECT_FROM_TABLE(_dbTable, "Deleted=0", "")
         End Function
 
         Public Shared Function GetAllParams() As DataTable
-            Dim ds As DataTable = HelpersObnorelPublic.SQL2.SELECT_FROM_TABLE(_dbTableParams, "Deleted=0", "")
-            Return ds
+            Return HelpersObnorelPublic.SQL2.SELECT_FROM_TABLE(_dbTableParams, "Deleted=0", "")
         End Function
 
 

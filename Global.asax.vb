@@ -6,7 +6,6 @@ Public Class [Global]
     Inherits System.Web.HttpApplication
 
     Private Sub Session_OnStart()
-        Dim sessId As String = Session.SessionID
 
     End Sub
 

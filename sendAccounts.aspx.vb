@@ -45,7 +45,6 @@ Public Class dev_xmlAccountsImporter_sendAccounts
         For Each uploadedFile As String In uploadFileCollection.AllKeys
 
             If uploadFileCollection(uploadedFile).ContentLength > 0 Then     'esta posteando realmente un archivo
-                Dim fileUploadName As String = uploadFileCollection(uploadedFile).FileName
                 Dim fileLength As Integer = uploadFileCollection(uploadedFile).ContentLength
 
                 Dim uploadStream As Stream = uploadFileCollection(uploadedFile).InputStream
@@ -90,7 +89,6 @@ Public Class dev_xmlAccountsImporter_sendAccounts
             Try
                 webResponse = webRequest.GetResponse()
             Catch ex As System.Net.WebException
-                Dim err_details As String = ""
                 Dim err_msg = ""
                 Dim webex As Exception = ex
                 While webex IsNot Nothing

@@ -23,7 +23,6 @@ Public Class simulator
         For Each uploadedFile As String In uploadFileCollection.AllKeys
 
             If uploadFileCollection(uploadedFile).ContentLength > 0 Then     'esta posteando realmente un archivo
-                Dim fileUploadName As String = uploadFileCollection(uploadedFile).FileName
                 Dim fileLength As Integer = uploadFileCollection(uploadedFile).ContentLength
 
                 Dim uploadStream As Stream = uploadFileCollection(uploadedFile).InputStream
@@ -38,12 +37,6 @@ Public Class simulator
     End Function
 
     Private Sub RequestSoftphone(ByVal xmlBytes As Byte())
-
-        Dim errMessage As String = ""
-        If errMessage > "" Then
-            Response.Write(errMessage)
-            Exit Sub
-        End If
 
         If xmlBytes Is Nothing Then
             Response.Write("XML is null")
@@ -96,7 +89,7 @@ Public Class simulator
                 If headers IsNot Nothing Then
                     Dim contentDisposition As String = headers.Get("content-disposition")
                     If contentDisposition IsNot Nothing AndAlso contentDisposition.Length > 0 Then
-                        Dim splitContentDisposition As String() = contentDisposition.Split(New [String]() {"filename="}, StringSplitOptions.None)
+                        Dim splitContentDisposition As String() = contentDisposition.Split(New String() {"filename="}, StringSplitOptions.None)
                         If splitContentDisposition.Length > 1 Then
                             filename = splitContentDisposition(1)
                         End If

@@ -172,7 +172,6 @@ Public Class software
                             Dim acsLogFile As String = Path.Combine(acsLogFolder, String.Format("{0}_REQUEST_external.xml", Format(Now, "yyyyMMdd_HHmmss")))
                             incoming_xml.WriteXml(acsLogFile, XmlWriteMode.IgnoreSchema)
                         Catch ex As Exception
-                            Dim m As String = ex.Message
                         End Try
                     End If
 
